@@ -6,7 +6,6 @@
  * goes through the private Order step, which saves the order and then lowers stock per detail row.
  */
 using Microsoft.VisualBasic;
-using Models;
 using System;
 using System.Web;
 using System.Web.UI;

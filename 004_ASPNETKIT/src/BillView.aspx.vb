@@ -110,7 +110,7 @@ Public Class BillView
     ''' <param name="e"></param>
     Private Sub LinkButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LinkButton1.Click
         ' Makes the same Controller call as the billing button on the main menu.
-        Dim gate As New Controller.Controller
+        Dim gate As New Controller
         gate.Billing()
     End Sub
 

@@ -122,7 +122,7 @@ Public Class BillingForm
 
 			' The grid is not bound again after this call, so a billed row keeps its button
 			' until the page binds its data again.
-			Dim gate As New Controller.Controller()
+			Dim gate As New Controller()
 			gate.Bill(hBillID)
 		End If
 	End Sub

@@ -36,24 +36,24 @@ Public Class Default2
     '!Description : OrderButtonが押下された時の処理
     Private Sub OrderButton_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles OrderButton.Click
         ' Ordering area.
-        Dim gate As New Controller.Controller
+        Dim gate As New Controller
         gate.GoOrder()
     End Sub
 
     Private Sub ShipButton_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles ShipButton.Click
         ' Shipping area.
-        Dim gate As New Controller.Controller
+        Dim gate As New Controller
         gate.Shipping()
     End Sub
 
     Private Sub BillButton_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles BillButton.Click
-        Dim gate As New Controller.Controller
+        Dim gate As New Controller
         ' Billing area, which leads to the paged order list in BillingForm.
         gate.Billing()
     End Sub
 
     Private Sub StockButton_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles StockButton.Click
-        Dim gate As New Controller.Controller
+        Dim gate As New Controller
         ' Stock management area.
         gate.ManageStocks()
     End Sub
