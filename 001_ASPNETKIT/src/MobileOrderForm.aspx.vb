@@ -203,7 +203,7 @@ Public Class MobileOrderForm
             Dim dv As DataView = ds.Order_Details.DefaultView
             dv.RowFilter = "ProductID='" & e.ListItem("ProductID") & "'"
             ds.Order_Details.RemoveOrder_DetailsRow(CType(dv(0).Row, Orders.Order_DetailsRow))
-            If dv.Count > 0 Then
+            If ds.Order_Details.Rows.Count > 0 Then
                 Validate_Click(source, e)
             Else
                 Session.Remove("Orders")
