@@ -20,7 +20,7 @@ install() {
 
 build() {
   install
-  dotnet build -nologo -v q ASPNETKIT.slnx
+  dotnet build -nologo -v q -clp:ErrorsOnly ASPNETKIT.slnx
 }
 
 listening() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
