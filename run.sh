@@ -6,6 +6,7 @@
 #   bash run.sh test     builds, serves both sites on a fresh database, runs the tests
 # The sites and the SQL Server stand-in run in the foreground and stop with this script.
 set -euo pipefail
+export PATH="$PATH:/usr/sbin"
 cd "$(dirname "$0")"
 top=$PWD
 run=$top/.run
