@@ -143,17 +143,23 @@ Public Class RichSiteTests
         Assert.Equal(ids(0), b.Grid("OrderGrid")(1)(0))
     End Sub
 
+    ' Sets the newest order's date from the list, then posts that stale list again, as the
+    ' browser's back button allows: the view and the list keep the first date.
+    Private Shared Sub AssertKeepsFirstDate(id As String, menuButton As String, command As String, dateLabel As String)
+        Dim b = Menu().ClickImage(menuButton)
+        Dim list = b.Page
+        Dim first = b.Link(command, 0).Text(dateLabel)
+        Threading.Thread.Sleep(1100)
+        b.Page = list
+        Assert.Equal(first, b.Link(command, 0).Text(dateLabel))
+        Assert.Equal(first, Row(b.Link("一覧へ戻る", 0), "OrderGrid", id)(4))
+    End Sub
+
     <Fact>
     Public Sub AShippedOrderKeepsItsFirstShipDate()
         Dim id = PlaceOrder("7", "1")
         Menu().ClickImage("BillButton").Link("請求", 0)
-        Dim b = Menu().ClickImage("ShipButton")
-        Dim list = b.Page
-        Dim first = b.Link("出荷", 0).Text("ShipDateLabel")
-        Threading.Thread.Sleep(1100)
-        b.Page = list
-        Assert.Equal(first, b.Link("出荷", 0).Text("ShipDateLabel"))
-        Assert.Equal(first, Row(b.Link("一覧へ戻る", 0), "OrderGrid", id)(4))
+        AssertKeepsFirstDate(id, "ShipButton", "出荷", "ShipDateLabel")
     End Sub
 
     <Fact>
@@ -176,14 +182,7 @@ Public Class RichSiteTests
 
     <Fact>
     Public Sub ABilledOrderKeepsItsFirstBillDate()
-        Dim id = PlaceOrder("8", "1")
-        Dim b = Menu().ClickImage("BillButton")
-        Dim list = b.Page
-        Dim first = b.Link("請求", 0).Text("BillDateLabel")
-        Threading.Thread.Sleep(1100)
-        b.Page = list
-        Assert.Equal(first, b.Link("請求", 0).Text("BillDateLabel"))
-        Assert.Equal(first, Row(b.Link("一覧へ戻る", 0), "OrderGrid", id)(4))
+        AssertKeepsFirstDate(PlaceOrder("8", "1"), "BillButton", "請求", "BillDateLabel")
     End Sub
 
     <Fact>
