@@ -35,8 +35,8 @@ Public Class GlobalMobile
     Sub Application_Start(ByVal sender As Object, ByVal e As EventArgs)
         ' Fires when the application is started
         Application.Lock()
-        ' Change this line with your server's name and SQL Server password
-        Application("CONNECTION_STRING") = "data source=(local);initial catalog=ASPNETKIT;user id=sa;password=;"
+        ' Set your server's name and SQL Server password in Web.config's ASPNETKIT connection string
+        Application("CONNECTION_STRING") = System.Configuration.ConfigurationManager.ConnectionStrings("ASPNETKIT").ConnectionString
         ' Lock and UnLock bracket the write so no other request touches application state while it
         ' is set.
         Application.UnLock()

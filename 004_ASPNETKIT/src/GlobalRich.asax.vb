@@ -34,7 +34,7 @@ Public Class GlobalRich
         Application.Lock()
         ' Application state is shared by every session; the lock keeps other requests from
         ' touching it while the value is written.
-        Application("CONNECTION_STRING") = "data source=(local);initial catalog=ASPNETKIT;user id=sa;password=;"
+        Application("CONNECTION_STRING") = System.Configuration.ConfigurationManager.ConnectionStrings("ASPNETKIT").ConnectionString
         Application.UnLock()
 
     End Sub
