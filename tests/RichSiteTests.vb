@@ -90,6 +90,30 @@ Public Class RichSiteTests
     End Sub
 
     <Fact>
+    Public Sub AnEmptyOrTooLargeQuantityAddsNoLine()
+        Dim b = Menu().ClickImage("OrderButton")
+        Dim stock12 = CInt(SelectProduct(b, "12").Text("InStock"))
+        b.Post("Quantity", "", "AddOrderLine", "x")
+        Assert.Empty(Lines(b))
+        b.Post("Quantity", CStr(stock12 + 1), "AddOrderLine", "x")
+        Assert.Empty(Lines(b))
+    End Sub
+
+    <Fact>
+    Public Sub AnEditedLineIsLimitedByTheStockOfItsOwnProduct()
+        Dim b = Menu().ClickImage("OrderButton")
+        Dim stock6 = CInt(SelectProduct(b, "6").Text("InStock"))
+        AddLine(b, "6", "1")
+        Dim stock12 = CInt(SelectProduct(b, "12").Text("InStock"))
+        b.Link("編集", 0)
+        b.Link("更新", 0, b.Name("QuantityBox"), CStr(stock12 + 1))
+        Assert.Equal({"6x" & (stock12 + 1)}, Lines(b))
+        b.Link("編集", 0)
+        b.Link("更新", 0, b.Name("QuantityBox"), CStr(stock6 + 1))
+        Assert.Equal({"6x" & (stock12 + 1)}, Lines(b.Link("取消", 0)))
+    End Sub
+
+    <Fact>
     Public Sub AddingAProductTwiceShowsTheMessageAndKeepsTheLines()
         Dim b = Menu().ClickImage("OrderButton")
         AddLine(b, "3", "1")

@@ -118,8 +118,9 @@ Public Class OrderForm
     ''' one row matches.
     ''' </summary>
     Protected Sub Update(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs)
-        ' With no order in Session there are no detail rows to change.
-        If Session("Orders") Is Nothing Then
+        ' With no order in Session there are no detail rows to change, and a quantity that fails
+        ' the RangeValidator beside it in cell 4 changes nothing.
+        If Session("Orders") Is Nothing OrElse Not CType(e.Item.Cells(4).Controls(2), RangeValidator).IsValid Then
             Return
         End If
 
@@ -278,8 +279,11 @@ Public Class OrderForm
 
 
             ' Configure the Range Validator for the Quantity Column
-            ' to Validate only the right number of items are ordered
-            CType(obj, WebControls.RangeValidator).MaximumValue = CLng(Me.InStock.Text)
+            ' to Validate only the right number of items are ordered, from the stock of the
+            ' edited line's own product
+            Dim ProductsData As DataSet = CType(Session("Products"), DataSet)
+            CType(obj, WebControls.RangeValidator).MaximumValue = _
+                ProductsData.Tables("Products").Select("ProductId = " & OrderGrid.DataKeys(e.Item.ItemIndex).ToString())(0)("Stock")
 
         End If
 
@@ -329,6 +333,11 @@ Public Class OrderForm
 
         Dim MyOrders As Orders
         Dim MyOrdersRow As Orders.OrdersRow
+
+        ' An empty, non-numeric or over-stock quantity adds no line.
+        If Not IsValid Then
+            Return
+        End If
 
         If Session("Orders") Is Nothing Then
 
