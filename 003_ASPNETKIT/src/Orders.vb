@@ -17,8 +17,11 @@ Public Class OrderManager
 		Dim ds As New DataSet
 
 		conn.Open()
-		da.Fill(ds, "Orders")
-		conn.Close()
+		Try
+			da.Fill(ds, "Orders")
+		Finally
+			conn.Close()
+		End Try
 
 		Return ds
 
@@ -37,8 +40,11 @@ Public Class OrderManager
     		comm.Parameters.Add("@orderID", OrderID)
 
     		conn.Open()
-    		comm.ExecuteNonQuery()
-    		conn.Close()
+    		Try
+    			comm.ExecuteNonQuery()
+    		Finally
+    			conn.Close()
+    		End Try
 
     	End Sub 
 
@@ -53,16 +59,19 @@ Public Class OrderManager
     		comm.Parameters.Add("@orderID", OrderID)
 
     		conn.Open()
-    		comm.ExecuteNonQuery()
-    		conn.Close()
+    		Try
+    			comm.ExecuteNonQuery()
+    		Finally
+    			conn.Close()
+    		End Try
 
     	End Sub 
 
     	''' <summary>
-    	''' Inserts the new order rows and their detail lines from the typed dataset. Only rows in
-    	''' the Added state are sent, so modified or deleted rows in Orders_ are ignored. The
-    	''' command builders generate the INSERT statements from the SELECT column lists, so only
-    	''' those columns are written.
+    	''' Inserts the new order rows and their detail lines from the typed dataset in one
+    	''' transaction. Only rows in the Added state are sent, so modified or deleted rows in
+    	''' Orders_ are ignored. The command builders generate the INSERT statements from the SELECT
+    	''' column lists, so only those columns are written.
     	''' </summary>
     	Sub OrderConfirm(ByVal Orders_ As Orders)
 
@@ -81,16 +90,29 @@ Public Class OrderManager
 			OrderDetailBuilder.QuotePrefix = "["
 			OrderDetailBuilder.QuoteSuffix = "]"
 
+			' The rows are accepted only once both updates are committed, so after a failure a
+			' repeat call sends the headers again as well.
+			OrdersDataAdapter.AcceptChangesDuringUpdate = False
+			OrderDetailDataAdapter.AcceptChangesDuringUpdate = False
+
 			conn.Open()
+			Dim OrderTransaction = conn.BeginTransaction()
+			OrdersComm.Transaction = OrderTransaction
+			OrderDetailComm.Transaction = OrderTransaction
 
 			' Order headers are inserted before their detail lines, so each detail row's OrderID
-			' refers to an order that already exists. After a successful update the adapter
-			' accepts the changes, so those rows are no longer Added and a repeat call will not
-			' insert them again.
-			OrdersDataAdapter.Update(Orders_.Orders.Select(Nothing, Nothing, DataViewRowState.Added))
-			OrderDetailDataAdapter.Update(Orders_.Order_Details.Select(Nothing, Nothing, DataViewRowState.Added))
-
-			conn.Close()
+			' refers to an order that already exists. If either update fails, Close rolls the
+			' transaction back, so no header stays without its lines. After the commit the rows
+			' are accepted, so they are no longer Added and a repeat call will not insert them
+			' again.
+			Try
+				OrdersDataAdapter.Update(Orders_.Orders.Select(Nothing, Nothing, DataViewRowState.Added))
+				OrderDetailDataAdapter.Update(Orders_.Order_Details.Select(Nothing, Nothing, DataViewRowState.Added))
+				OrderTransaction.Commit()
+				Orders_.AcceptChanges()
+			Finally
+				conn.Close()
+			End Try
 
     	End Sub 
 
@@ -105,18 +127,22 @@ Public Class Employees
 	Private Shared EmployeesSet As DataSet
 
 	Shared Function GetEmployees() As DataSet
-		' Only the first call queries the database. Later calls return the same DataSet instance
-		' to every caller.
+		' Only calls made before a fill has succeeded query the database. The field is set only
+		' after the fill, so later calls return the same filled DataSet instance to every caller.
 		If EmployeesSet Is Nothing Then
 			Dim conn As New Sqlclient.SqlConnection(HttpContext.Current.Application("CONNECTION_STRING"))
 			Dim comm As New Sqlclient.SqlCommand("SELECT EmployeeId, Name FROM Employees", conn)
 			Dim da As New Sqlclient.SqlDataAdapter(comm)
 
-			EmployeesSet = New DataSet()
+			Dim ds = New DataSet()
 
 			conn.Open()
-			da.Fill(EmployeesSet, "Employees")
-			conn.Close()
+			Try
+				da.Fill(ds, "Employees")
+			Finally
+				conn.Close()
+			End Try
+			EmployeesSet = ds
 		End If
 		Return EmployeesSet
 	End Function
@@ -138,11 +164,14 @@ Public Class Customers
 			Dim da As New Sqlclient.SqlDataAdapter(comm)
 
 			Dim ds = New DataSet()
-			CustomersSet = New DataSet()
 
 			conn.Open()
-			da.Fill(CustomersSet, "Customers")
-			conn.Close()
+			Try
+				da.Fill(ds, "Customers")
+			Finally
+				conn.Close()
+			End Try
+			CustomersSet = ds
 		End If
 		Return CustomersSet
 	End Function
@@ -194,49 +223,51 @@ Public Class Bill
 
 		conn.Open()
 
-		Dim dr As Sqlclient.SqlDataReader
+		Try
+			Dim dr As Sqlclient.SqlDataReader
 
-		'populate variables with invoice header 
-		dr = commOrder.ExecuteReader(CommandBehavior.SingleRow)
-		' If no order matches, the header fields keep their defaults: Nothing for strings and
-		' DateTime.MinValue for dates.
-		If dr.Read() Then
-			OrderID_ = dr.GetGuid(0).ToString
-			OrderDate_ = dr.GetDateTime(1)
-			' GetDateTime cannot read a database null, so the order must already have a BillDate.
-			BillDate_ = dr.GetDateTime(2)
+			'populate variables with invoice header 
+			dr = commOrder.ExecuteReader(CommandBehavior.SingleRow)
+			' If no order matches, the header fields keep their defaults: Nothing for strings and
+			' DateTime.MinValue for dates.
+			If dr.Read() Then
+				OrderID_ = dr.GetGuid(0).ToString
+				OrderDate_ = dr.GetDateTime(1)
+				' GetDateTime cannot read a database null, so the order must already have a BillDate.
+				BillDate_ = dr.GetDateTime(2)
 
-			CustomerName_ = dr.GetString(3)
-			Address_ = dr.GetString(4)
-			Post_ = dr.GetString(5)
-			ContactName_ = dr.GetString(6)
-			Phone_ = dr.GetString(7)
-			Fax_ = dr.GetString(8)
-		End If
-		' The header reader is closed before the detail reader runs, because one connection holds
-		' only one open reader at a time.
-		dr.Close()
+				CustomerName_ = dr.GetString(3)
+				Address_ = dr.GetString(4)
+				Post_ = dr.GetString(5)
+				ContactName_ = dr.GetString(6)
+				Phone_ = dr.GetString(7)
+				Fax_ = dr.GetString(8)
+			End If
+			' The header reader is closed before the detail reader runs, because one connection holds
+			' only one open reader at a time.
+			dr.Close()
 
-		'populate Data Table with invoice detail 
-		dr = commDetail.ExecuteReader
-		Dim dRow As DataRow
-		OrderDetail_ = CreateDataTable()
-		' The query computes SubTotal as Quantity × Price. For example, 3 units at 2.50 give 7.50,
-		' and that amount is added to the total.
-		Do While dr.Read()
-			dRow = OrderDetail_.NewRow
-			dRow(0) = dr.GetInt32(0)
-			dRow(1) = dr.GetString(1)
-			dRow(2) = dr.GetInt32(2)
-			dRow(3) = dr.GetDecimal(3)
-			dRow(4) = dr.GetDecimal(4)
-			' TotalPrice_ starts at zero, so an order with no detail lines totals 0.
-			TotalPrice_ += dr.GetDecimal(4)
-			OrderDetail_.Rows.Add(dRow)
-		Loop
-		dr.Close()
-
-		conn.Close()
+			'populate Data Table with invoice detail 
+			dr = commDetail.ExecuteReader
+			Dim dRow As DataRow
+			OrderDetail_ = CreateDataTable()
+			' The query computes SubTotal as Quantity × Price. For example, 3 units at 2.50 give 7.50,
+			' and that amount is added to the total.
+			Do While dr.Read()
+				dRow = OrderDetail_.NewRow
+				dRow(0) = dr.GetInt32(0)
+				dRow(1) = dr.GetString(1)
+				dRow(2) = dr.GetInt32(2)
+				dRow(3) = dr.GetDecimal(3)
+				dRow(4) = dr.GetDecimal(4)
+				' TotalPrice_ starts at zero, so an order with no detail lines totals 0.
+				TotalPrice_ += dr.GetDecimal(4)
+				OrderDetail_.Rows.Add(dRow)
+			Loop
+			dr.Close()
+		Finally
+			conn.Close()
+		End Try
 	End Sub
 
     ''' <summary>

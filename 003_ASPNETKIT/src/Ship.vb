@@ -47,39 +47,42 @@ Public Class Ship
     ' Both commands share this connection, so the first reader is closed before the second runs,
     ' because a SqlConnection here allows only one open data reader at a time.
     cn.Open()
-    ' SingleRow reads at most one row. If no order matches, Read returns False, the strings stay
-    ' Nothing and both dates stay at DateTime.MinValue.
-    Dim dr1 As SqlDataReader = cmd1.ExecuteReader(CommandBehavior.SingleRow)
-    If dr1.Read() Then
-      ' The order key is read as a Guid and kept only in its string form.
-      OrderID_ = dr1.GetGuid(0).ToString()
-      OrderDate_ = dr1.GetDateTime(1)
-      ShipDate_ = dr1.GetDateTime(2)
-      CustomerName_ = dr1.GetString(3)
-      Address_ = dr1.GetString(4)
-      Post_ = dr1.GetString(5)
-      ContactName_ = dr1.GetString(6)
-      Phone_ = dr1.GetString(7)
-      Fax_ = dr1.GetString(8)
-    End If
-    dr1.Close()
+    Try
+      ' SingleRow reads at most one row. If no order matches, Read returns False, the strings stay
+      ' Nothing and both dates stay at DateTime.MinValue.
+      Dim dr1 As SqlDataReader = cmd1.ExecuteReader(CommandBehavior.SingleRow)
+      If dr1.Read() Then
+        ' The order key is read as a Guid and kept only in its string form.
+        OrderID_ = dr1.GetGuid(0).ToString()
+        OrderDate_ = dr1.GetDateTime(1)
+        ShipDate_ = dr1.GetDateTime(2)
+        CustomerName_ = dr1.GetString(3)
+        Address_ = dr1.GetString(4)
+        Post_ = dr1.GetString(5)
+        ContactName_ = dr1.GetString(6)
+        Phone_ = dr1.GetString(7)
+        Fax_ = dr1.GetString(8)
+      End If
+      dr1.Close()
 
-    ' With no order lines, OrderDetail is still an empty table with its three columns, never
-    ' Nothing.
-    Dim dr2 As SqlDataReader = cmd2.ExecuteReader()
-    OrderDetail_ = CreateDataTable()
-    Dim datarow As DataRow
-    Do While dr2.Read
-      datarow = OrderDetail_.NewRow
-      ' Indexes 0, 1 and 2 are ProductID, ProductName and Quantity, both in the query and in
-      ' CreateDataTable.
-      datarow(0) = dr2.GetInt32(0)
-      datarow(1) = dr2.GetString(1)
-      datarow(2) = dr2.GetInt32(2)
-      OrderDetail_.Rows.Add(datarow)
-    Loop
-    dr2.Close()
-    cn.Close()
+      ' With no order lines, OrderDetail is still an empty table with its three columns, never
+      ' Nothing.
+      Dim dr2 As SqlDataReader = cmd2.ExecuteReader()
+      OrderDetail_ = CreateDataTable()
+      Dim datarow As DataRow
+      Do While dr2.Read
+        datarow = OrderDetail_.NewRow
+        ' Indexes 0, 1 and 2 are ProductID, ProductName and Quantity, both in the query and in
+        ' CreateDataTable.
+        datarow(0) = dr2.GetInt32(0)
+        datarow(1) = dr2.GetString(1)
+        datarow(2) = dr2.GetInt32(2)
+        OrderDetail_.Rows.Add(datarow)
+      Loop
+      dr2.Close()
+    Finally
+      cn.Close()
+    End Try
   End Sub
 
   Public ReadOnly Property OrderID() As String

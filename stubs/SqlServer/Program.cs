@@ -1,7 +1,7 @@
 // Stand-in for Microsoft SQL Server, which can't be had here; it is not SQL Server. It listens on
 // 127.0.0.1:1433, where SqlClient goes for "data source=(local)", speaks the part of TDS 7.4 that
 // the sites' SqlClient uses (PRELOGIN with no encryption, LOGIN7, SQL batches, sp_executesql RPCs,
-// browse mode for SqlCommandBuilder) and runs the SQL on SQLite through Microsoft.Data.Sqlite.
+// browse mode for SqlCommandBuilder, local transactions) and runs the SQL on SQLite through Microsoft.Data.Sqlite.
 // Usage: SqlServer DATABASE_FILE SCHEMA_SCRIPT (the script runs when the file does not exist yet).
 using System.Data;
 using System.Globalization;
@@ -34,6 +34,7 @@ class Tds(NetworkStream net, string file)
     static readonly byte[] Collation = [0x09, 0x04, 0xD0, 0x00, 0x34];
     SqliteConnection db;
     bool fmtOnly, browse;
+    long transaction;
     readonly MemoryStream buf = new();
     BinaryWriter W => new(buf, Encoding.Unicode, true);
 
@@ -58,6 +59,7 @@ class Tds(NetworkStream net, string file)
                     case 0x10: Login(); break;
                     case 0x01: Batch(Encoding.Unicode.GetString(msg, Headers(msg), msg.Length - Headers(msg))); break;
                     case 0x03: Rpc(msg); break;
+                    case 0x0E: Transaction(msg); break;
                     case 0x06: Done(0xFD, 0x20, 0, 0); break;
                     default: Done(0xFD, 0, 0, 0); break;
                 }
@@ -65,7 +67,42 @@ class Tds(NetworkStream net, string file)
             }
         }
         catch (IOException) { }
-        finally { db?.Dispose(); net.Dispose(); }
+        finally
+        {
+            if (transaction > 0) Monitor.Exit(Gate);
+            db?.Dispose();
+            net.Dispose();
+        }
+    }
+
+    // Transaction manager requests: begin (5), commit (7) and rollback (8) of a local transaction,
+    // answered with its 8-byte descriptor. While one is open this connection holds Gate, so the
+    // other connections' statements wait for its end.
+    void Transaction(byte[] msg)
+    {
+        int request = BitConverter.ToUInt16(msg, Headers(msg));
+        if (request == 5 && transaction == 0)
+        {
+            Monitor.Enter(Gate);
+            transaction = Environment.TickCount64;
+            Run("BEGIN");
+            EnvChange(8, [8, .. BitConverter.GetBytes(transaction)], [0]);
+        }
+        else if (request is 7 or 8 && transaction > 0)
+        {
+            Run(request == 7 ? "COMMIT" : "ROLLBACK");
+            EnvChange((byte)(request + 2), [0], [8, .. BitConverter.GetBytes(transaction)]);
+            transaction = 0;
+            Monitor.Exit(Gate);
+        }
+        Done(0xFD, 0, 0, 0);
+    }
+
+    void Run(string sql)
+    {
+        using var cmd = db.CreateCommand();
+        cmd.CommandText = sql;
+        cmd.ExecuteNonQuery();
     }
 
     // A message is one or more packets: an 8-byte header (type, status, big-endian length, ...)
