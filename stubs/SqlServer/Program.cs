@@ -1,7 +1,8 @@
 // Stand-in for Microsoft SQL Server, which can't be had here; it is not SQL Server. It listens on
 // 127.0.0.1:1433, where SqlClient goes for "data source=(local)", speaks the part of TDS 7.4 that
 // the sites' SqlClient uses (PRELOGIN with no encryption, LOGIN7, SQL batches, sp_executesql RPCs,
-// browse mode for SqlCommandBuilder, local transactions) and runs the SQL on SQLite through Microsoft.Data.Sqlite.
+// browse mode for SqlCommandBuilder, local transactions) and runs the SQL on SQLite through
+// Microsoft.Data.Sqlite.
 // Usage: SqlServer DATABASE_FILE SCHEMA_SCRIPT (the script runs when the file does not exist yet).
 using System.Data;
 using System.Globalization;
@@ -69,8 +70,8 @@ class Tds(NetworkStream net, string file)
         catch (IOException) { }
         finally
         {
-            if (transaction > 0) Monitor.Exit(Gate);
             db?.Dispose();
+            if (transaction > 0) Monitor.Exit(Gate);
             net.Dispose();
         }
     }
