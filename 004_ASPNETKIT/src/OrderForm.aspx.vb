@@ -45,9 +45,7 @@ Public Class OrderForm
     ''' here means a message set by AddOrderLine_Click shows only in that one response.
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        '<Tag-VB3>
         Quantity.Attributes.Add("Style", "text-align:right;")
-        '</Tag-VB3>
 
         If Not IsPostBack Then
             ' Populate the DropDownList Controls with Customer,Employee and Product Data
@@ -63,12 +61,10 @@ Public Class OrderForm
     ''' </summary>
     Private Sub BindData(ByVal sender As Object, ByVal e As EventArgs)
 
-        '<Tag-VB7>
         Me.Product.DataSource = CType(Session("Products"), DataSet)
         Me.Product.DataMember = "Products"
         Me.Product.DataTextField = "ProductName"
         Me.Product.DataValueField = "ProductId"
-        '</Tag-VB7>
 
         Me.Customer.DataSource = CType(Session("Customers"), DataSet)
         Me.Customer.DataMember = "Customers"
