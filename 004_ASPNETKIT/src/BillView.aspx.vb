@@ -1,5 +1,4 @@
 Imports System.Web.UI.WebControls
-Imports Controller
 Imports System
 
 ''' <summary>

@@ -1,4 +1,3 @@
-Imports Controller
 ''' <summary>
 ''' Main menu page; each button makes a new Controller and calls the one method for its area, and
 ''' the page itself keeps no state.

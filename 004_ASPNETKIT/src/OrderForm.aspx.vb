@@ -1,6 +1,5 @@
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports Controller
 
 ''' <summary>
 ''' Keeps one order in progress in Session("Orders"): AddOrderLine_Click creates or extends it, the

@@ -1,6 +1,5 @@
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports Controller
 
 ''' <summary>
 ''' Lists orders from the DataSet stored in Session("Orders"), newest first and across pages, and

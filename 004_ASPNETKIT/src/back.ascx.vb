@@ -1,5 +1,3 @@
-Imports Controller
-
 Public MustInherit Class back
     Inherits System.Web.UI.UserControl
     Protected WithEvents ImageButton1 As System.Web.UI.WebControls.ImageButton
