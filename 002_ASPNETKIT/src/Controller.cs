@@ -5,11 +5,8 @@
  * "Customers", "Orders", "Stocks", "OrderID"), then transfers or redirects. Confirming an order
  * goes through the private Order step, which saves the order and then lowers stock per detail row.
  */
-using Microsoft.VisualBasic;
 using System;
 using System.Web;
-using System.Web.UI;
-using System.Web.UI.WebControls;
 namespace ASP.NET.KIT
 {
     public class Controller
@@ -32,9 +29,8 @@ namespace ASP.NET.KIT
         /// </summary>
         private void ManageOrders()
         {
-            HttpContext current = HttpContext.Current;
             OrderManager orderManager = new OrderManager();
-            current.Session.Add("Orders", orderManager.GetOrderList());
+            HttpContext.Current.Session.Add("Orders", orderManager.GetOrderList());
         }
         public void Shipping()
         {
@@ -84,23 +80,21 @@ namespace ASP.NET.KIT
         public void OrderMobile(Orders Orders_)
         {
             this.Order(Orders_);
-            HttpContext current = HttpContext.Current;
             StockManager stockManager = new StockManager();
-            current.Session.Add("Products", stockManager.GetProducts());
+            HttpContext.Current.Session.Add("Products", stockManager.GetProducts());
         }
         private void Order(Orders Orders_)
         {
             OrderManager orderManager = new OrderManager();
             orderManager.OrderConfirm(Orders_);
-            foreach (Orders.Order_DetailsRow order_DetailsRow in Orders_.Order_Details.Rows)
+            foreach (Orders.Order_DetailsRow detail in Orders_.Order_Details.Rows)
             {
                 // Quantity 3 becomes StockAdd(id, -3); checked makes an overflowing negation throw
                 // instead of wrapping.
-                this.StockAdd(order_DetailsRow.ProductID, checked(order_DetailsRow.Quantity * -1));
+                this.StockAdd(detail.ProductID, checked(-detail.Quantity));
             }
-            HttpContext current = HttpContext.Current;
             // Dropping "Orders" means the next Shipping or Billing call reloads the list.
-            current.Session.Remove("Orders");
+            HttpContext.Current.Session.Remove("Orders");
         }
         public void Ship(Guid OrderID)
         {
