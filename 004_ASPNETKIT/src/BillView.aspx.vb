@@ -52,10 +52,7 @@ Public Class BillView
         ' labels and grid from view state.
         If IsPostBack = False Then
             ' セッションより受領した親IDを取得
-            Dim tempOrderID As Guid = New Guid(Session("OrderID").ToString())
-
-            '対象のOrderIDを保存する
-            TargetOrderID = tempOrderID
+            TargetOrderID = New Guid(Session("OrderID").ToString())
 
             ' 詳細情報を取得
             Call BindData(sender, e)

@@ -117,12 +117,11 @@ Public Class BillingForm
 			' ItemIndex counts rows within the current page, which matches DataKeys after
 			' paging; the key goes through its string form, so OrderID must be in Guid format.
 			Dim BillID As Guid = New Guid(OrderGrid.DataKeys(e.Item.ItemIndex).ToString())
-			Dim hBillID As Guid = BillID
 
 			' The grid is not bound again after this call, so a billed row keeps its button
 			' until the page binds its data again.
 			Dim gate As New Controller()
-			gate.Bill(hBillID)
+			gate.Bill(BillID)
 		End If
 	End Sub
 End Class

@@ -132,12 +132,12 @@ Public Class OrderForm
          OrderGrid.DataKeys(e.Item.ItemIndex).ToString())
 
         ' If one Detail row is found
-        If (CType(details_rows, Array).Length = 1) Then
+        If details_rows.Length = 1 Then
             ' Begin the Edit(Update) of the DataRow
             details_rows(0).BeginEdit()
 
             ' Set the Quantity column to the current value
-            details_rows(0)("Quantity") = CType(e.Item.Cells(4).Controls(1), TextBox).Text
+            details_rows(0)("Quantity") = QuantityValue.Text
 
             ' End the edit
             details_rows(0).EndEdit()
@@ -190,7 +190,7 @@ Public Class OrderForm
          OrderGrid.DataKeys(e.Item.ItemIndex).ToString())
 
         ' If one Detail row is found
-        If (CType(details_rows, Array).Length = 1) Then
+        If details_rows.Length = 1 Then
             ' Mark the row for deletion
             details_rows(0).Delete()
 
@@ -363,7 +363,7 @@ Public Class OrderForm
                             CType(Product.SelectedItem.Value, Integer), _
                             CType(Quantity.Text, Integer), _
                             CType(Price.Text, Decimal))
-        Catch eventVariable As System.Data.ConstraintException
+        Catch ex As System.Data.ConstraintException
             ' Message
             ErrorMsg.Text = "商品が重複しています。編集機能を使ってください。"
         End Try

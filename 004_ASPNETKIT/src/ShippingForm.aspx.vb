@@ -128,7 +128,7 @@ Public Class ShippingForm
 
         Dim oId As Guid
 
-        If (CType(e.CommandName, String) = "Ship") Then
+        If e.CommandName = "Ship" Then
 
             oId = New Guid(OrderGrid.DataKeys(e.Item.ItemIndex).ToString())
 
