@@ -110,8 +110,7 @@ Public Class MobileOrderForm
         dv = ds.Tables("Products").DefaultView
         ' Filter the view to the selected product ID
         dv.RowFilter = "ProductId = '" & ProductID & "'"
-        Dim dr As DataRow = dv(0).Row
-        Return dr
+        Return dv(0).Row
     End Function
 
     ''' <summary>
@@ -158,8 +157,8 @@ Public Class MobileOrderForm
 
             Try
                 ' The price is looked up fresh from the products data for the line being added.
-                Dim datar As DataRow = Me.GetProductsRow(CInt(ProductsList.Selection.Value).ToString)
-                ds.Order_Details.AddOrder_DetailsRow(dr, CInt(ProductsList.Selection.Value), CInt(Quantity.Text), CDec(datar("Price")))
+                Dim productRow As DataRow = Me.GetProductsRow(CInt(ProductsList.Selection.Value).ToString)
+                ds.Order_Details.AddOrder_DetailsRow(dr, CInt(ProductsList.Selection.Value), CInt(Quantity.Text), CDec(productRow("Price")))
                 ' The session is updated only when the line was accepted. A rejected duplicate
                 ' leaves the stored order unchanged, and control still returns to Form2.
                 Session("Orders") = ds

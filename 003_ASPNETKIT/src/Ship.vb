@@ -35,14 +35,14 @@ Public Class Ship
     Dim cn As SqlConnection = New SqlConnection(CStr(HttpContext.Current.Application("CONNECTION_STRING")))
     ' Joining Customers brings the customer's address and contact details in with the order
     ' header, so one query fills every header field.
-    Dim sql1 As String = "SELECT OrderID, OrderDate, ShipDate, CustomerName, Address, Post, ContactName, Phone, Fax " +
+    Dim orderSql As String = "SELECT OrderID, OrderDate, ShipDate, CustomerName, Address, Post, ContactName, Phone, Fax " +
       "FROM Orders INNER JOIN Customers ON Orders.CustomerID = Customers.CustomerID WHERE OrderID = @orderID"
-    Dim sql2 As String = "SELECT [Order Details].ProductID, ProductName, Quantity " +
+    Dim detailSql As String = "SELECT [Order Details].ProductID, ProductName, Quantity " +
       "FROM [Order Details] INNER JOIN Products ON [Order Details].ProductID = Products.ProductID WHERE OrderID = @orderID"
-    Dim cmd1 As SqlCommand = New SqlCommand(sql1, cn)
-    cmd1.Parameters.Add("@orderID", OrderID)
-    Dim cmd2 As SqlCommand = New SqlCommand(sql2, cn)
-    cmd2.Parameters.Add("@orderID", OrderID)
+    Dim orderCmd As SqlCommand = New SqlCommand(orderSql, cn)
+    orderCmd.Parameters.Add("@orderID", OrderID)
+    Dim detailCmd As SqlCommand = New SqlCommand(detailSql, cn)
+    detailCmd.Parameters.Add("@orderID", OrderID)
 
     ' Both commands share this connection, so the first reader is closed before the second runs,
     ' because a SqlConnection here allows only one open data reader at a time.
@@ -50,36 +50,36 @@ Public Class Ship
     Try
       ' SingleRow reads at most one row. If no order matches, Read returns False, the strings stay
       ' Nothing and both dates stay at DateTime.MinValue.
-      Dim dr1 As SqlDataReader = cmd1.ExecuteReader(CommandBehavior.SingleRow)
-      If dr1.Read() Then
+      Dim orderReader As SqlDataReader = orderCmd.ExecuteReader(CommandBehavior.SingleRow)
+      If orderReader.Read() Then
         ' The order key is read as a Guid and kept only in its string form.
-        OrderID_ = dr1.GetGuid(0).ToString()
-        OrderDate_ = dr1.GetDateTime(1)
-        ShipDate_ = dr1.GetDateTime(2)
-        CustomerName_ = dr1.GetString(3)
-        Address_ = dr1.GetString(4)
-        Post_ = dr1.GetString(5)
-        ContactName_ = dr1.GetString(6)
-        Phone_ = dr1.GetString(7)
-        Fax_ = dr1.GetString(8)
+        OrderID_ = orderReader.GetGuid(0).ToString()
+        OrderDate_ = orderReader.GetDateTime(1)
+        ShipDate_ = orderReader.GetDateTime(2)
+        CustomerName_ = orderReader.GetString(3)
+        Address_ = orderReader.GetString(4)
+        Post_ = orderReader.GetString(5)
+        ContactName_ = orderReader.GetString(6)
+        Phone_ = orderReader.GetString(7)
+        Fax_ = orderReader.GetString(8)
       End If
-      dr1.Close()
+      orderReader.Close()
 
       ' With no order lines, OrderDetail is still an empty table with its three columns, never
       ' Nothing.
-      Dim dr2 As SqlDataReader = cmd2.ExecuteReader()
+      Dim detailReader As SqlDataReader = detailCmd.ExecuteReader()
       OrderDetail_ = CreateDataTable()
       Dim datarow As DataRow
-      Do While dr2.Read
+      Do While detailReader.Read
         datarow = OrderDetail_.NewRow
         ' Indexes 0, 1 and 2 are ProductID, ProductName and Quantity, both in the query and in
         ' CreateDataTable.
-        datarow(0) = dr2.GetInt32(0)
-        datarow(1) = dr2.GetString(1)
-        datarow(2) = dr2.GetInt32(2)
+        datarow(0) = detailReader.GetInt32(0)
+        datarow(1) = detailReader.GetString(1)
+        datarow(2) = detailReader.GetInt32(2)
         OrderDetail_.Rows.Add(datarow)
       Loop
-      dr2.Close()
+      detailReader.Close()
     Finally
       cn.Close()
     End Try

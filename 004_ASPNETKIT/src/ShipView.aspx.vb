@@ -48,8 +48,8 @@ Public Class ShipView
     Private Sub BindData(ByVal sender As Object, ByVal e As EventArgs)
         ' All header fields and the detail lines come from one Ship instance built for the order
         ' key.
-        Dim C As Ship = New Ship(TargetOrderID)
-        With C
+        Dim currentShip As Ship = New Ship(TargetOrderID)
+        With currentShip
 
             OrderIDLabel.Text = .OrderID.ToString
             ' ToString turns the dates into text laid out by the request thread's current culture.
@@ -64,7 +64,7 @@ Public Class ShipView
         End With
 
         With Order_DetailGrid
-            .DataSource = C.OrderDetail
+            .DataSource = currentShip.OrderDetail
             ' The detail source must contain a table named OrderDetails, whose rows the grid
             ' shows.
             .DataMember = "OrderDetails"

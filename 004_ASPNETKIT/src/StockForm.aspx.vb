@@ -72,14 +72,14 @@ Public Class StockForm
     Protected Sub Update(ByVal sender As Object, ByVal e As DataGridCommandEventArgs)
 
         ' Only the direct children of the fourth cell are searched for QuantityOnGrid; if the box
-        ' is absent, C is Nothing and reading C.Text throws.
-        Dim C = CType(GetControlByID(e.Item.Cells(3).Controls, "QuantityOnGrid"), TextBox)
+        ' is absent, QuantityBox is Nothing and reading QuantityBox.Text throws.
+        Dim QuantityBox = CType(GetControlByID(e.Item.Cells(3).Controls, "QuantityOnGrid"), TextBox)
 
-        Dim Contro As New Controller
+        Dim stockController As New Controller
 
         ' The second cell's text and the box's raw text are passed as they are; nothing here
         ' converts them to numbers.
-        Contro.StockSet(e.Item.Cells.Item(1).Text, C.Text)
+        stockController.StockSet(e.Item.Cells.Item(1).Text, QuantityBox.Text)
 
         InventoryGrid.EditItemIndex = -1
         BindGrid()
