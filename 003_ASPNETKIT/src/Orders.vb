@@ -130,9 +130,9 @@ Public Class Employees
 		' Only calls made before a fill has succeeded query the database. The field is set only
 		' after the fill, so later calls return the same filled DataSet instance to every caller.
 		If EmployeesSet Is Nothing Then
-			Dim conn As New Sqlclient.SqlConnection(HttpContext.Current.Application("CONNECTION_STRING"))
-			Dim comm As New Sqlclient.SqlCommand("SELECT EmployeeId, Name FROM Employees", conn)
-			Dim da As New Sqlclient.SqlDataAdapter(comm)
+			Dim conn As New SqlClient.SqlConnection(HttpContext.Current.Application("CONNECTION_STRING"))
+			Dim comm As New SqlClient.SqlCommand("SELECT EmployeeId, Name FROM Employees", conn)
+			Dim da As New SqlClient.SqlDataAdapter(comm)
 
 			Dim ds = New DataSet()
 
@@ -159,9 +159,9 @@ Public Class Customers
 
 	Shared Function GetCustomers() As DataSet
 		If CustomersSet Is Nothing Then
-			Dim conn As New Sqlclient.SqlConnection(HttpContext.Current.Application("CONNECTION_STRING"))
-			Dim comm As New Sqlclient.SqlCommand("SELECT CustomerId, CustomerName FROM Customers", conn)
-			Dim da As New Sqlclient.SqlDataAdapter(comm)
+			Dim conn As New SqlClient.SqlConnection(HttpContext.Current.Application("CONNECTION_STRING"))
+			Dim comm As New SqlClient.SqlCommand("SELECT CustomerId, CustomerName FROM Customers", conn)
+			Dim da As New SqlClient.SqlDataAdapter(comm)
 
 			Dim ds = New DataSet()
 
@@ -199,7 +199,7 @@ Public Class Bill
 	''' The column order must match the detail query's column order, because the constructor's loop
 	''' fills each row by index.
 	''' </summary>
-	Private Function CreateDataTable() As Datatable
+	Private Function CreateDataTable() As DataTable
 		'creates a datatable with a structure similar to the ProductCart object 
 
 		Dim dt = New DataTable("OrderDetails")
@@ -212,19 +212,19 @@ Public Class Bill
 	End Function
 
 	Sub New( ByVal OrderID As Guid)
-		Dim conn As New Sqlclient.SqlConnection(HttpContext.Current.Application("CONNECTION_STRING"))
+		Dim conn As New SqlClient.SqlConnection(HttpContext.Current.Application("CONNECTION_STRING"))
 
-		Dim commOrder = New Sqlclient.SqlCommand("SELECT OrderID, OrderDate, BillDate, CustomerName, Address, Post, ContactName, Phone, Fax FROM Orders INNER JOIN Customers ON Orders.CustomerID = Customers.CustomerID WHERE OrderID = @orderID", conn)
+		Dim commOrder = New SqlClient.SqlCommand("SELECT OrderID, OrderDate, BillDate, CustomerName, Address, Post, ContactName, Phone, Fax FROM Orders INNER JOIN Customers ON Orders.CustomerID = Customers.CustomerID WHERE OrderID = @orderID", conn)
 		' The same OrderID is bound to both the header query and the detail query.
 		commOrder.Parameters.Add("@orderID", OrderID)
 
-		Dim commDetail = New Sqlclient.SqlCommand("SELECT [Order Details].ProductID, ProductName, Quantity, [Order Details].Price, Quantity * [Order Details].Price AS SubTotal FROM [Order Details] INNER JOIN Products ON [Order Details].ProductID = Products.ProductID WHERE OrderID = @orderID", conn)
+		Dim commDetail = New SqlClient.SqlCommand("SELECT [Order Details].ProductID, ProductName, Quantity, [Order Details].Price, Quantity * [Order Details].Price AS SubTotal FROM [Order Details] INNER JOIN Products ON [Order Details].ProductID = Products.ProductID WHERE OrderID = @orderID", conn)
 		commDetail.Parameters.Add("@orderID", OrderID)
 
 		conn.Open()
 
 		Try
-			Dim dr As Sqlclient.SqlDataReader
+			Dim dr As SqlClient.SqlDataReader
 
 			'populate variables with invoice header 
 			dr = commOrder.ExecuteReader(CommandBehavior.SingleRow)
@@ -324,7 +324,7 @@ Public Class Bill
     ''' <summary>
     ''' Returns the same DataTable instance that the constructor filled, not a copy.
     ''' </summary>
-    Public ReadOnly Property OrderDetail() As Datatable
+    Public ReadOnly Property OrderDetail() As DataTable
         Get
             Return OrderDetail_
         End Get

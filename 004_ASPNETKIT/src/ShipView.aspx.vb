@@ -27,7 +27,7 @@ Public Class ShipView
     Protected WithEvents ShipDateLabel As System.Web.UI.WebControls.Label
     Protected WithEvents Order_DetailGrid As System.Web.UI.WebControls.DataGrid
 
-    Private TargetOrderID As GUID
+    Private TargetOrderID As Guid
     Protected WithEvents LinkButton1 As System.Web.UI.WebControls.LinkButton
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'ページの表示時に呼び出されます
@@ -36,7 +36,7 @@ Public Class ShipView
             ' NullReferenceException when the session holds no OrderID, and FormatException when
             ' the text is not in Guid format. Binding runs only on the first request; postbacks
             ' keep the label and grid values from view state.
-            TargetOrderID = New GUID(Session("OrderID").ToString)
+            TargetOrderID = New Guid(Session("OrderID").ToString)
 
             BindData(sender, e)
             ' Page.DataBind binds every control on the page recursively, so the detail grid is
